@@ -31,15 +31,15 @@ Public Class DWHS
         dwDs.Tables("CD").Rows.Add(New Object() {10, "分米(dm)"})
         dwDs.Tables("CD").Rows.Add(New Object() {100, "厘米(cm)"})
         dwDs.Tables("CD").Rows.Add(New Object() {1000, "毫米(mm)"})
-        dwDs.Tables("CD").Rows.Add(New Object() {3.28038, "英尺(ft)"})
+        dwDs.Tables("CD").Rows.Add(New Object() {3.2808399, "英尺(ft)"})
         dwDs.Tables("CD").Rows.Add(New Object() {39.3700787401575, "英寸(in)"})
-        dwDs.Tables("CD").Rows.Add(New Object() {0.001, "英里(mile)"})
-        dwDs.Tables("CD").Rows.Add(New Object() {0.000621504039776259, "英寻(fm)"})
-        dwDs.Tables("CD").Rows.Add(New Object() {0.546746856205577, "海里(nmile)"})
-        dwDs.Tables("CD").Rows.Add(New Object() {0.000539956803455, "埃(a)"})
-        dwDs.Tables("CD").Rows.Add(New Object() {10000000000.0, "码(yd)"})
-        dwDs.Tables("CD").Rows.Add(New Object() {1.093613, "密尔(mil)"})
-        dwDs.Tables("CD").Rows.Add(New Object() {39370.0787401575, "杆<(rad)"})
+        dwDs.Tables("CD").Rows.Add(New Object() {0.001, "公里(km)"})
+        dwDs.Tables("CD").Rows.Add(New Object() {0.000621371192, "英里(mile)"})
+        dwDs.Tables("CD").Rows.Add(New Object() {0.546806649, "英寻(fm)"})
+        dwDs.Tables("CD").Rows.Add(New Object() {0.000539956803455, "海里(nmile)"})
+        dwDs.Tables("CD").Rows.Add(New Object() {10000000000.0, "埃(a)"})
+        dwDs.Tables("CD").Rows.Add(New Object() {1.093613, "码(yd)"})
+        dwDs.Tables("CD").Rows.Add(New Object() {39370.0787401575, "密尔(mil)"})
         dwDs.Tables.Add("TJ")
         dwDs.Tables("TJ").Columns.Add("DwData")
         dwDs.Tables("TJ").Columns.Add("DwName")
@@ -69,7 +69,7 @@ Public Class DWHS
         dwDs.Tables("RL").Rows.Add(New Object() {0.000000377672, "马力小时(Hp·h)"})
         dwDs.Tables("RL").Rows.Add(New Object() {0.101972, "公斤力·米(kgf·m)"})
         dwDs.Tables("RL").Rows.Add(New Object() {0.00986923, "升·大气压(L·atm)"})
-        dwDs.Tables("RL").Rows.Add(New Object() {107, "尔格(erg)"})
+        dwDs.Tables("RL").Rows.Add(New Object() {10000000, "尔格(erg)"})
         dwDs.Tables("RL").Rows.Add(New Object() {0.000238846, "千卡(kacl)"})
         dwDs.Tables("RL").Rows.Add(New Object() {0.000000277778, "千瓦小时(kW·h)"})
         dwDs.Tables("RL").Rows.Add(New Object() {0.000000372506, "英马力小时(UKHp·h)"})
@@ -109,11 +109,11 @@ Public Class DWHS
         dwDs.Tables("TJLL").Rows.Add(New Object() {1000, "升/秒(L/s)"})
         dwDs.Tables("TJLL").Rows.Add(New Object() {127132.92, "立方英尺/时(ft3/h)"})
         dwDs.Tables("TJLL").Rows.Add(New Object() {2118.882, "立方英尺/分(ft3/Min)"})
-        dwDs.Tables("TJLL").Rows.Add(New Object() {0.0245240972222222, "立方英尺/秒(ft3/s)"})
+        dwDs.Tables("TJLL").Rows.Add(New Object() {3051190.08, "立方英尺/天(ft3/d)"})
         dwDs.Tables("TJLL").Rows.Add(New Object() {35.3147, "立方英尺/秒(ft3/s)"})
-        dwDs.Tables("TJLL").Rows.Add(New Object() {219.969, "立方英尺/天(ft3/d)"})
-        dwDs.Tables("TJLL").Rows.Add(New Object() {264.172, "英加仑/秒(UKgal/s)"})
-        dwDs.Tables("TJLL").Rows.Add(New Object() {6.28994, "美加仑/秒(U.Sgal/s)"})
+        dwDs.Tables("TJLL").Rows.Add(New Object() {219.969, "英加仑/秒(UKgal/s)"})
+        dwDs.Tables("TJLL").Rows.Add(New Object() {264.172, "美加仑/秒(U.Sgal/s)"})
+        dwDs.Tables("TJLL").Rows.Add(New Object() {6.28994, "美油桶/秒(USbbl/s)"})
         dwDs.Tables.Add("YL")
         dwDs.Tables("YL").Columns.Add("DwData")
         dwDs.Tables("YL").Columns.Add("DwName")
@@ -135,7 +135,7 @@ Public Class DWHS
         dwDs.Tables("MJ").Rows.Add(New Object() {100, "平方分米(dm2)"})
         dwDs.Tables("MJ").Rows.Add(New Object() {10000, "平方厘米(cm2)"})
         dwDs.Tables("MJ").Rows.Add(New Object() {1000000, "平方毫米(mm2)"})
-        dwDs.Tables("MJ").Rows.Add(New Object() {10.7608929444, "平方英尺(ft2)"})
+        dwDs.Tables("MJ").Rows.Add(New Object() {10.7639104, "平方英尺(ft2)"})
         dwDs.Tables("MJ").Rows.Add(New Object() {1550.0031, "平方英寸(in2)"})
         dwDs.Tables("MJ").Rows.Add(New Object() {0.000001, "平方公里(km2)"})
         dwDs.Tables("MJ").Rows.Add(New Object() {0.0001, "公顷(ha)"})
@@ -238,6 +238,44 @@ ssa:
         SsWr = value
     End Function
 
+    ''' <summary>
+    ''' Converts the value in TextBox1 from the unit selected in ListBox2 to the one selected in
+    ''' ListBox3, rounded to weishu decimal places. Returns "" when the value or a unit's DwData is
+    ''' not a number, as while a list is still being bound.
+    ''' </summary>
+    Private Function zh(ByVal weishu As Integer) As String
+        Dim value As Double
+        Dim dw1 As Double
+        Dim dw2 As Double
+        If Not (IsNumeric(TextBox1.Text) And IsNumeric(ListBox2.SelectedValue) And IsNumeric(ListBox3.SelectedValue)) Then
+            Return ""
+        End If
+        value = CDbl(TextBox1.Text)
+        dw1 = CDbl(ListBox2.SelectedValue)
+        dw2 = CDbl(ListBox3.SelectedValue)
+        If ListBox1.SelectedIndex = 1 Then '温度: DwData 1..4 是℃、K、°F、°R的代码
+            Select Case dw1 '先换算为℃
+                Case 2
+                    value = value - 273.15
+                Case 3
+                    value = (value - 32) * 5 / 9
+                Case 4
+                    value = value * 5 / 9 - 273.15
+            End Select
+            Select Case dw2 '再换算为新单位
+                Case 2
+                    value = value + 273.15
+                Case 3
+                    value = value * 9 / 5 + 32
+                Case 4
+                    value = (value + 273.15) * 9 / 5
+            End Select
+        Else
+            value = value / dw1 * dw2 '先换算为第一行单位,再换算为新单位
+        End If
+        Return CStr(SsWr(value, weishu))
+    End Function
+
     Private Sub ListBox2_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListBox2.SelectedIndexChanged
         ' A change in either unit list recomputes the result with the current number of decimal
         ' places.
@@ -245,6 +283,14 @@ ssa:
     End Sub
 
     Private Sub ListBox3_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListBox3.SelectedIndexChanged
+        TextBox2.Text = zh(NumericUpDown1.Value)
+    End Sub
+
+    Private Sub TextBox1_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox1.TextChanged
+        TextBox2.Text = zh(NumericUpDown1.Value)
+    End Sub
+
+    Private Sub NumericUpDown1_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NumericUpDown1.ValueChanged
         TextBox2.Text = zh(NumericUpDown1.Value)
     End Sub
 
