@@ -3,7 +3,7 @@ using System;
 
 namespace NG_Cal
 {
-    class FlowCal
+    public class FlowCal
     {
         public double NozzleCal(ref NG_Cal.FlowParStruct flPar, ref NG_Cal.GasPropsSTRUCT ptAGA10)
         {
