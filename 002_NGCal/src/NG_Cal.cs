@@ -124,12 +124,12 @@ namespace NG_Cal
             public double dWobbeIndex;    // 华白数
             public double Pc;      // 临界压力
             public double TC;      // 临界温度
-            public double Bzsx;    // 标准沙相
-            public double Bzxx;    // 标准溶相
+            public double Bzsx;    // 标准上限
+            public double Bzxx;    // 标准下限
             public double TotalC;  // 总碳数
             public double C2;      // C2及重烃
             public double C2j;     // C2及碳含量mol
-            public double C3j;     // C3及碳含量mo1
+            public double C3j;     // C3及碳含量mol
             public double C4j;     // C4及碳含量
             public double C5j;     // C5量含量
             public double C6j;     // C6量含量
@@ -205,7 +205,7 @@ namespace NG_Cal
             ptTherm = null;
             return 0;
         }
-        #region GB11602 国标计算
+        #region GB11062 国标计算
         public double GB11062Cal(ref NG_Cal.GasPropsSTRUCT ptAGA10)
         {
             return ptAGA10.dZb11062;
@@ -221,7 +221,7 @@ namespace NG_Cal
             return flPar.dVFlowb;
         }
         #endregion
-        #region 计算SOS Sound Of Speed
+        #region 计算SOS Speed Of Sound
         /// <summary>
         /// Calculates the speed of sound at the working state held in ptAGA10. The calculators are
         /// created on demand if NG_Cal_Init was not called.
@@ -263,10 +263,9 @@ namespace NG_Cal
         // k, are required for the pressure ratio. The fluid density is needed at the appropriate
         // pressure in the diffuser, and the efficiency k c must be supplied to calculate this.
         // As the specific isentropic enthalpy change along a line of constant entropy (s
-        // consta) on a Mollier chart can he obtained as:
+        // constant) on a Mollier chart can be obtained as:
         public double Crit(ref NG_Cal.GasPropsSTRUCT ptAGA10, double dPlenumVelocity)
         {
-            double TestW2;
             double H2Guess;
             double S;
             double H1;
