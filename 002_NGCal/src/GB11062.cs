@@ -36,7 +36,6 @@ namespace NG_Cal
         };
         private static readonly double[] adZair = { 0.99941, 0.99958, 0.99963 };  // 空气压缩因子
         private const double dMair = 28.9626;   // 干空气摩尔质量 g/mol
-        private const double dR = 8.314510;     // J/(mol·K)
         #endregion
 
         /// <summary>
@@ -76,7 +75,7 @@ namespace NG_Cal
             }
             // Z = 1 − (p2/101.325)·(Σx√b)², which is the 1998 form at 101.325 kPa.
             double dZ = 1 - dP2 / 101.325 * dSumB * dSumB;
-            double dMolV = dP2 / (dR * dT2);   // kmol/m³
+            double dMolV = dP2 / (NG_Cal.RGAS * dT2);   // kmol/m³
             ptAGA10.dZb11062 = dZ;
             ptAGA10.dRhob11062 = dM * dMolV / dZ;
             ptAGA10.dRD_Ideal11062 = dM / dMair;
