@@ -158,9 +158,7 @@ namespace NG_Cal
             int NumFor;
             int NumFor2;
             double NumChange;
-            int NumState;
 
-            NumState = 0;
             for (NumFor = 0; NumFor < MyArray.GetUpperBound(0); NumFor++)
             {
                 for (NumFor2 = MyArray.GetUpperBound(0); NumFor2 > NumFor; NumFor2--)
@@ -174,10 +172,7 @@ namespace NG_Cal
                         MyArray[NumFor2 - 1] = NumChange;
 
                     }
-                    // NumState counts comparisons but is never read.
-                    NumState++;
                 }
-                NumState++;
             }
             NumMin = MyArray[MyArray.GetUpperBound(0)];
             return MyArray[0];
