@@ -159,7 +159,6 @@ Public Class DWHS
         dwDs.Tables("WD").Rows.Add(New Object() {2, "热力学温度(K)"})
         dwDs.Tables("WD").Rows.Add(New Object() {3, "华氏度(°F)"})
         dwDs.Tables("WD").Rows.Add(New Object() {4, "°R"})
-        dwDsN = New System.Data.DataSet
         ' ListBox3 needs its own tables. Two lists bound to the same DataTable share one currency
         ' manager, so choosing a unit in one would move the selection in the other. Copy gives
         ' dwDsN separate tables with the same rows.
@@ -167,9 +166,7 @@ Public Class DWHS
     End Sub
 
     Private Sub ListBox1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListBox1.SelectedIndexChanged
-        Dim tempint As Integer
-        tempint = ListBox1.SelectedIndex '显示单位
-        Select Case tempint
+        Select Case ListBox1.SelectedIndex '显示单位
             Case 0
                 ' Table names must match those created in DWHS_Load.
                 Call CopyItem(dwDs.Tables("YL"), dwDsN.Tables("YL"))
@@ -219,20 +216,20 @@ Public Class DWHS
         ' A product too large for a Long raises an overflow, and the handler then returns value
         ' unrounded.
         On Error GoTo ssa
-        Dim aa As Double
-        Dim ab As Long
+        Dim nextDigit As Double
+        Dim scaled As Long
         ' Assigning to a Long rounds to the nearest whole number, with halves going to the even
-        ' one, so ab is already rounded here rather than cut off. E.g. value 1.23456 with weishu 2
-        ' gives 123.456, so ab is 123.
-        ab = value * (10 ^ weishu) '保留第weishu位,放大
-        ' The leftover lies between -0.5 and 0.5, so aa reaches 5 only on an exact half that the
-        ' Long conversion rounded down to even. E.g. 0.125 with weishu 2 gives 12.5, so ab is 12
-        ' and aa is 5; ab then becomes 13 and the result is 0.13.
-        aa = Int((value * (10 ^ weishu) - ab) * 10)
-        If aa >= 5 Then '4舍5入
-            ab = ab + 1
+        ' one, so scaled is already rounded here rather than cut off. E.g. value 1.23456 with
+        ' weishu 2 gives 123.456, so scaled is 123.
+        scaled = value * (10 ^ weishu) '保留第weishu位,放大
+        ' The leftover lies between -0.5 and 0.5, so nextDigit reaches 5 only on an exact half that
+        ' the Long conversion rounded down to even. E.g. 0.125 with weishu 2 gives 12.5, so scaled
+        ' is 12 and nextDigit is 5; scaled then becomes 13 and the result is 0.13.
+        nextDigit = Int((value * (10 ^ weishu) - scaled) * 10)
+        If nextDigit >= 5 Then '4舍5入
+            scaled = scaled + 1
         End If
-        SsWr = ab / (10 ^ weishu) '缩小
+        SsWr = scaled / (10 ^ weishu) '缩小
         Exit Function
 ssa:
         SsWr = value
